@@ -1,0 +1,5 @@
+''' <summary>
+''' Declares no members, so an instance holds nothing.
+''' </summary>
+Public Class Options
+End Class
