@@ -12,3 +12,12 @@ Public Enum PairStatus
     Joined
     Separated
 End Enum
+''' <summary>
+''' What a hint marks on a cell or pair. None comes first, so a cleared HintSet is 0.
+''' </summary>
+Public Enum HintTarget
+    None
+    Source
+    Peer
+    Removed
+End Enum

@@ -208,8 +208,9 @@ Public Class Grid
 
         For y = 0 To Puzzle.Height - 1
             For x = 0 To Puzzle.Width - 1
-                ' Cells is indexed (column, row), while the pair arrays are indexed (row, column).
-                Dim cellItem As Cell = Puzzle.Cells(x, y)
+                ' Puzzle's default property is indexed (column, row), while the pair arrays are
+                ' indexed (row, column).
+                Dim cellItem As Cell = Puzzle(x, y)
 
                 ' show value
                 Dim cs As ColorSetIndex = ColorSetIndex.Unbound

@@ -445,6 +445,20 @@ Public Class Peer
     Public Cell As Cell
     Public Dir As Direction
 
+    ''' <summary>
+    ''' ce sees other across pr. The peer takes its slot in ce, on the side where other lies.
+    ''' </summary>
+    Public Sub New(ByVal pr As Pair, ByVal ce As Cell, ByVal other As Cell)
+        Pair = pr
+        Cell = other
+        If ce.Y = other.Y Then
+            Dir = If(other.X > ce.X, Direction.Right, Direction.Left)
+        Else
+            Dir = If(other.Y > ce.Y, Direction.Down, Direction.Up)
+        End If
+        ce(Dir) = Me
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> _
     Public Function CompareTo(ByVal other As Peer) As Integer Implements System.IComparable(Of Peer).CompareTo
         Return Pair.RandomNumber.CompareTo(other.Pair.RandomNumber)
