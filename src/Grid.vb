@@ -4,6 +4,22 @@
 ''' </summary>
 Public Class Grid
 
+    Public Sub New()
+        InitializeComponent()
+        DoubleBuffered = True
+        Puzzle = New Puzzle
+        ' One set for each ColorSetIndex, in its order.
+        ColorSets = New ColorSet() {New ColorSet(Brushes.White, Brushes.Black),
+                                    New ColorSet(Brushes.LightCoral, Brushes.DarkRed),
+                                    New ColorSet(Brushes.PaleGreen, Brushes.Black),
+                                    New ColorSet(Brushes.LightYellow, Brushes.DarkGoldenrod),
+                                    New ColorSet(Brushes.Gold, Brushes.Black)}
+        ' Indexed by HintTarget. GetHint marks cells as Source, Peer or Removed, and pairs only as
+        ' Removed.
+        HintBacks = New SolidBrush() {Nothing, Brushes.LightSkyBlue, Brushes.LightCyan, Brushes.Plum}
+        HintBorders = New SolidBrush() {Nothing, Nothing, Nothing, Brushes.OrangeRed}
+    End Sub
+
     ''' <summary>
     ''' Steps the units digit down within Filter1..Max. For example, with Max 6, 34 becomes 33 and
     ''' then 33 wraps to 36. A negative filter starts at 0.
