@@ -91,6 +91,7 @@ Public Class Form1
         For Each ch As Char In s
 
             i = Cell.ValueFromProgressChar(ch)
+            If digitsOnly AndAlso Not Char.IsDigit(ch) Then i = -1
             If i >= 0 Then counts(i) += 1
 
         Next
@@ -100,7 +101,7 @@ Public Class Form1
         j = 9
         While counts(j) = 0
             If j = 1 Then
-                If Not digitsOnly Then OpenFromString(s, True)
+                If Not digitsOnly Then OpenFromString(s, True) : Exit Sub
                 MsgBox("Not a valid Domino puzzle", MsgBoxStyle.Exclamation, "Load Error")
                 Exit Sub
             End If
@@ -111,7 +112,7 @@ Public Class Form1
             ' Each value must appear exactly Max+2 times, as in a full double-Max set. For Max 6,
             ' seven values times 8 gives 56 cells.
             If counts(i) <> j + 2 Then
-                If Not digitsOnly Then OpenFromString(s, True)
+                If Not digitsOnly Then OpenFromString(s, True) : Exit Sub
                 MsgBox("Not a valid Domino puzzle", MsgBoxStyle.Exclamation, "Load Error")
                 Exit Sub
             End If
@@ -129,6 +130,7 @@ Public Class Form1
 
         For Each ch As Char In s
             value = Cell.ValueFromProgressChar(ch)
+            If digitsOnly AndAlso Not Char.IsDigit(ch) Then value = -1
 
             ' Characters that map to no value are skipped. After the checks above, index ends at
             ' (Max+1)*(Max+2) cells.
