@@ -504,7 +504,7 @@ Public Class Puzzle
 			If c.IsCorneredTopLeft Then
 				' top left
 				If c.CellRightDown.IsCorneredBottomRight Then
-					If Not c.CellRight.IsCorneredTopLeft Or Not c.CellDown.IsCorneredBottomRight Then
+					If Not c.CellRight.IsCorneredTopRight Or Not c.CellDown.IsCorneredBottomLeft Then
 						c.HintSet = HintTarget.Source
 						c.CellRightDown.HintSet = HintTarget.Source
 						c.CellRight.HintSet = HintTarget.Peer
@@ -515,7 +515,7 @@ Public Class Puzzle
 			ElseIf c.IsCorneredBottomLeft Then
 				' bottom left
 				If c.CellRightUp.IsCorneredTopRight Then
-					If Not c.CellRight.IsCorneredBottomLeft Or Not c.CellUp.IsCorneredTopRight Then
+					If Not c.CellRight.IsCorneredBottomRight Or Not c.CellUp.IsCorneredTopLeft Then
 						c.HintSet = HintTarget.Source
 						c.CellRightUp.HintSet = HintTarget.Source
 						c.CellRight.HintSet = HintTarget.Peer

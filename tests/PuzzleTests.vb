@@ -94,6 +94,18 @@ Public Class PuzzleTests
     End Sub
 
     <Fact>
+    Public Sub AnIsolatedSquareIsNoLongerAHint()
+        ' 0 1 1 2 / 2 0 1 2 / 0 0 1 2, with every tile but the two in the top-left square joined:
+        ' that square can still be tiled either way, and nothing around it is left to separate.
+        Dim pz = Load(3, "011220120012")
+        For Each p In {pz.VerticalPairs(0, 2), pz.VerticalPairs(0, 3), pz.HorizontalPairs(2, 2), pz.HorizontalPairs(2, 0)}
+            p.Toggle(True)
+        Next
+        Assert.Equal(4, pz.Pairs.Where(Function(p) p.Status = PairStatus.Unknown).Count)
+        Assert.Equal("No more hints", pz.GetHint())
+    End Sub
+
+    <Fact>
     Public Sub FilterStepsWrapWithinTheSet()
         Dim gd As New Grid
         gd.Puzzle.SetSize(7)
