@@ -286,6 +286,7 @@ Public Class Form1
             End If
         Next
 
+        Grid.Puzzle.ClearHint()
         spMessage.Text = ""
         Grid.Refresh()
         Filter.Refresh()

@@ -166,9 +166,11 @@ Public Class FormTests
     Public Sub ShowSolutionJoinsEveryCell()
         Using form As New Form1
             Dim pz = form.Grid.Puzzle
+            Item(form, "mcHint").PerformClick()
             pz.Pairs.First(Function(p) Not p.IsCorrect).Toggle(True)
             Item(form, "mcSolution").PerformClick()
-            Assert.All(pz.Cells, Sub(c) Assert.True(c.IsJoined And Not c.IsError))
+            ' A hint's colour would hide that its cells are joined.
+            Assert.All(pz.Cells, Sub(c) Assert.True(c.IsJoined And Not c.IsError And c.HintSet = HintTarget.None))
             Assert.All(pz.Pairs, Sub(p) Assert.Equal(p.IsCorrect, p.Status = PairStatus.Joined))
         End Using
     End Sub
