@@ -35,6 +35,13 @@ Public Class FormTests
             Invoke(ctl, {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
+    Private Shared Function Pixel(ByVal ctl As Control, ByVal x As Integer, ByVal y As Integer) As Drawing.Color
+        Using bmp As New Drawing.Bitmap(ctl.Width, ctl.Height)
+            ctl.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, ctl.Width, ctl.Height))
+            Return bmp.GetPixel(x, y)
+        End Using
+    End Function
+
     Private Shared Sub Key(ByVal form As Form1, ByVal k As Keys)
         GetType(Form1).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).
             Invoke(form, {New Message, k})
@@ -193,11 +200,30 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub FilterTileColoursSayHowEachDominoStands()
+        Using form As New Form1
+            Clipboard.SetText("001110")
+            Item(form, "mcPaste").PerformClick()
+            Dim tile = Function(n1 As Integer, n2 As Integer) Pixel(form.Filter, n2 * 31 + 1, n1 * 20 + 16).ToArgb
+            Assert.Equal(Drawing.Color.White.ToArgb, tile(0, 1))
+            ' The solution places each domino once.
+            form.Grid.Puzzle.VerticalPairs(0, 2).Toggle(True)
+            Assert.Equal(Drawing.Color.LightYellow.ToArgb, tile(0, 1))
+            ' r1-2c1 is {0,1} too: placed twice, and {0,0} and {1,1} have nowhere left.
+            form.Grid.Puzzle.VerticalPairs(0, 0).Toggle(True)
+            Assert.Equal({Drawing.Color.LightCoral.ToArgb, Drawing.Color.LightCoral.ToArgb, Drawing.Color.LightCoral.ToArgb},
+                         {tile(0, 0), tile(0, 1), tile(1, 1)})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FilterTilesAndKeysSelectADomino()
         Using form As New Form1
             ' The tile 2 5 stands in row 2, column 5 of the triangle.
             Click(form.Filter, 5 * 31 + 10, 2 * 20 + 8, MouseButtons.Left)
             Assert.Equal(25, form.Grid.Filter)
+            Dim cell = form.Grid.Puzzle.Combis(25).Pairs(0).Cells(0)
+            Assert.Equal(Drawing.Color.PaleGreen.ToArgb, Pixel(form.Grid, cell.X * 32 + 5, cell.Y * 32 + 30).ToArgb)
             Key(form, Keys.Right)
             Assert.Equal(26, form.Grid.Filter)
             Key(form, Keys.Down)
