@@ -166,6 +166,7 @@ Public Class FormTests
             Assert.Equal("Hidden single: Combination {0,0} only possible in r1c1-2", Status(form, "spMessage"))
             Assert.Equal(New Integer() {HintTarget.Source, HintTarget.Source, HintTarget.None},
                          form.Grid.Puzzle.Cells.Take(3).Select(Function(c) c.HintSet).ToArray())
+            Assert.Equal(Drawing.Color.LightSkyBlue.ToArgb, Pixel(form.Grid, 5, 30).ToArgb)
         End Using
     End Sub
 
@@ -195,6 +196,7 @@ Public Class FormTests
             Dim down = pz.VerticalPairs(1, 0)
             Click(form.Grid, 15, 68, MouseButtons.Right)
             Assert.Equal(PairStatus.Joined, down.Status)
+            Assert.Equal(Drawing.Color.LightYellow.ToArgb, Pixel(form.Grid, 5, 2 * 32 + 30).ToArgb)
             Assert.All(down.Peers, Sub(p) Assert.Equal(PairStatus.Separated, p.Status))
         End Using
     End Sub
