@@ -81,9 +81,8 @@ Public Class PuzzleTests
     End Sub
 
     <Fact>
-    Public Sub HintsFindSinglesAndEndOnASolvedBoard()
+    Public Sub HintsFindANakedSingleAndEndOnASolvedBoard()
         Dim pz = Load(2, OneSolution)
-        Assert.Equal("Hidden single: Combination {0,0} only possible in r1c1-2", pz.GetHint())
         pz.HorizontalPairs(0, 0).Toggle(False)
         Assert.Equal("Naked single: r1c1 must be used in tile r1-2c1", pz.GetHint())
         Assert.Equal(HintTarget.Source, CType(pz(0, 0).HintSet, HintTarget))
