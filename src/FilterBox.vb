@@ -58,6 +58,7 @@ Public Class FilterBox
                 g.DrawString(tx, Font, fo, n2 * 31 + 2, n1 * 20 + 1)
             Next
         Next
+        kp.Dispose()
     End Sub
     '
     Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
