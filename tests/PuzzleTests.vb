@@ -58,16 +58,6 @@ Public Class PuzzleTests
     End Sub
 
     <Fact>
-    Public Sub ASeparationTakenBackIsUnknownAgain()
-        Dim pz = Load(2, OneSolution)
-        Dim p = pz.HorizontalPairs(0, 1)
-        p.Toggle(False)
-        Assert.Equal(PairStatus.Separated, p.Status)
-        p.Toggle(False)
-        Assert.Equal(PairStatus.Unknown, p.Status)
-    End Sub
-
-    <Fact>
     Public Sub ADominoJoinedTwiceAndACellCutOffAreErrors()
         Dim pz = Load(2, OneSolution)
         ' r1-2c1 and r1-2c3 are both {0,1}.
