@@ -351,7 +351,6 @@ Public Class Cell : Inherits Node
     ''' </summary>
     Public ReadOnly Property LockedForText() As String
         Get
-            Dim res As Integer = -1
             For Each pr As Peer In Peers
                 If pr.Pair.Status = PairStatus.Joined Then Return ""
                 If pr.Pair.Status <> PairStatus.Separated Then Return pr.Pair.ValueText

@@ -90,7 +90,7 @@ Public Class Pair
                 Return ""
             End If
             ' For example, 25 shows as "{2,5}".
-            Return "{" & CType(aValue \ 10, String) & "," & CType(aValue Mod 10, String) & "}"
+            Return "{" & (aValue \ 10) & "," & (aValue Mod 10) & "}"
         End Get
     End Property
     Public ReadOnly Property HasValue() As Boolean
