@@ -33,8 +33,8 @@ Public Class Form1
     Private Sub SetSize(ByVal sz As Integer)
 
         Grid.Puzzle.SetSize(sz)
-        Grid.Width = 32 * Grid.Puzzle.Width + 5
-        Grid.Height = 32 * Grid.Puzzle.Height + 5
+        Grid.Width = Grid.CellSize * Grid.Puzzle.Width + Grid.BorderWidth
+        Grid.Height = Grid.CellSize * Grid.Puzzle.Height + Grid.BorderWidth
         mcGenSame.Text = "Generate 0-" & Grid.Puzzle.Max
 
         Filter.Width = 31 * sz

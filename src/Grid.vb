@@ -153,7 +153,7 @@ Public Class Grid
         Dim x_diff As Integer = 99
 
         Dim bottom As Integer = 2
-        Dim offset As Integer = CInt(32 / 3)
+        Dim offset As Integer = CInt(CellSize / 3)
         For r = 1 To Puzzle.Height - 1
             y_diff = Diff(r * CellSize + bottom, Y)
             If y_diff <= offset Then
@@ -268,7 +268,7 @@ Public Class Grid
         ' draw corners
         For r = 0 To Puzzle.Height
             For c = 0 To Puzzle.Width
-                g.FillRectangle(Brushes.Black, c * CellSize, r * CellSize, 5, 5)
+                g.FillRectangle(Brushes.Black, c * CellSize, r * CellSize, BorderWidth, BorderWidth)
             Next
         Next
 
@@ -279,9 +279,9 @@ Public Class Grid
                 Dim x As Integer = hp.Cells(1).X * CellSize + 1
                 Dim y As Integer = hp.Cells(1).Y * CellSize + BorderWidth
                 If hp.Status = PairStatus.Separated Then
-                    g.FillRectangle(Brushes.SlateGray, x, y, co, CellSize - 5)
+                    g.FillRectangle(Brushes.SlateGray, x, y, co, CellSize - BorderWidth)
                 Else
-                    g.FillRectangle(HintBorders(hp.HintSet), x, y, co, CellSize - 5)
+                    g.FillRectangle(HintBorders(hp.HintSet), x, y, co, CellSize - BorderWidth)
                 End If
             End If
         Next
@@ -291,9 +291,9 @@ Public Class Grid
                 Dim x As Integer = vp.Cells(1).X * CellSize + BorderWidth
                 Dim y As Integer = vp.Cells(1).Y * CellSize + 1
                 If vp.Status = PairStatus.Separated Then
-                    g.FillRectangle(Brushes.SlateGray, x, y, CellSize - 5, co)
+                    g.FillRectangle(Brushes.SlateGray, x, y, CellSize - BorderWidth, co)
                 Else
-                    g.FillRectangle(HintBorders(vp.HintSet), x, y, CellSize - 5, co)
+                    g.FillRectangle(HintBorders(vp.HintSet), x, y, CellSize - BorderWidth, co)
                 End If
             End If
         Next
