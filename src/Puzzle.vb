@@ -575,9 +575,9 @@ Public Class Puzzle
 								Dim r As Boolean = False
 								' Each value in the hash is a partner digit, so digit 3 with
 								' partner 5 reads Combis(35).
-								For Each i7 As Integer In Hashes.Item(h12).Values
+								For Each partner As Integer In Hashes.Item(h12).Values
 									Dim c2 As Combi
-									c2 = Combis(value * 10 + i7)
+									c2 = Combis(value * 10 + partner)
 									For Each p As Pair In c2.Pairs
 										If p.Status = PairStatus.Unknown Then
 											If Not p.Contains(c.Cells(i1), c.Cells(i2)) Then
@@ -589,13 +589,13 @@ Public Class Puzzle
 								Next
 								If r Then
 									Dim combiText As String = ""
-									For Each i7 As Integer In Hashes.Item(h12).Values
+									For Each partner As Integer In Hashes.Item(h12).Values
 										If combiText.Length > 0 Then
 											combiText &= ","
 										End If
 										' Concatenating the digits, value 3 and partner 5 give
 										' "{35}".
-										combiText &= "{" & value & i7 & "}"
+										combiText &= "{" & value & partner & "}"
 									Next
 									c.Cells(i1).HintSet = HintTarget.Source
 									c.Cells(i2).HintSet = HintTarget.Source
@@ -644,9 +644,9 @@ Public Class Puzzle
 										If Hashes.Item(h123).Count = 3 And Hashes.Item(h3).Count > 1 Then
 											' get the combis
 											Dim r As Boolean = False
-											For Each i7 As Integer In Hashes.Item(h123).Values
+											For Each partner As Integer In Hashes.Item(h123).Values
 												Dim c2 As Combi
-												c2 = Combis(value * 10 + i7)
+												c2 = Combis(value * 10 + partner)
 												For Each p As Pair In c2.Pairs
 													If p.Status = PairStatus.Unknown Then
 														If Not p.Contains(c.Cells(i1), c.Cells(i2), c.Cells(i3)) Then
@@ -658,11 +658,11 @@ Public Class Puzzle
 											Next
 											If r Then
 												Dim combiText As String = ""
-												For Each i7 As Integer In Hashes.Item(h123).Values
+												For Each partner As Integer In Hashes.Item(h123).Values
 													If combiText.Length > 0 Then
 														combiText &= ","
 													End If
-													combiText &= "{" & value & i7 & "}"
+													combiText &= "{" & value & partner & "}"
 												Next
 												c.Cells(i1).HintSet = HintTarget.Source
 												c.Cells(i2).HintSet = HintTarget.Source
