@@ -354,7 +354,7 @@ Public Class Puzzle
 		r &= "'"
 		Return r
 	End Function
-	Public ReadOnly Property Diagram2() As String
+	Public ReadOnly Property DetailedDiagram() As String
 		Get
 			Return GetDiagram(True)
 		End Get
