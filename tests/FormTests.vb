@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Each job through a Form1 made as My.Application makes it, its menu items clicked.
+''' The menu items, the board and the Filter box, through a Form1 made as My.Application makes it.
 ''' </summary>
 Public Class FormTests
 

@@ -1,7 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The rules that the jobs rest on. Most positions are 2 rows by 3 columns, the set 0-1.
+''' The rules that the menu items and the board rest on. Most positions are 2 rows by 3 columns,
+''' the set 0-1.
 ''' </summary>
 Public Class PuzzleTests
 
