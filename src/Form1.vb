@@ -199,7 +199,7 @@ Public Class Form1
     ''' <summary>
     ''' Any grid change drops the current hint and its message.
     ''' </summary>
-    Private Sub Grid_UpdateFilter() Handles Grid.Changed
+    Private Sub Grid_Changed() Handles Grid.Changed
 
         Grid.Puzzle.ClearHint()
         spMessage.Text = ""
